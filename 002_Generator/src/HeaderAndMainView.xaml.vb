@@ -1,0 +1,5 @@
+''' <summary>
+''' Code-behind adds no behaviour; the XAML declares no child elements.
+''' </summary>
+Public Class HeaderAndMainView
+End Class

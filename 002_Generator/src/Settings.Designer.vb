@@ -1,0 +1,139 @@
+Option Strict On
+Option Explicit On
+
+
+
+<Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(),  _
+ Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "14.0.0.0"),  _
+ Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+Partial Friend NotInheritable Class MySettings
+    Inherits Global.System.Configuration.ApplicationSettingsBase
+    
+    Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings()),MySettings)
+    
+#Region "My.Settings Auto-Save Functionality"
+#If _MyType = "WindowsForms" Then
+Private Shared addedHandler As Boolean
+
+Private Shared addedHandlerLockObject As New Object
+
+<Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
+Private Shared Sub AutoSaveSettings(ByVal sender As Global.System.Object, ByVal e As Global.System.EventArgs)
+    If My.Application.SaveMySettingsOnExit Then
+        My.Settings.Save()
+    End If
+End Sub
+#End If
+#End Region
+    
+    Public Shared ReadOnly Property [Default]() As MySettings
+        Get
+            
+#If _MyType = "WindowsForms" Then
+           If Not addedHandler Then
+                SyncLock addedHandlerLockObject
+                    If Not addedHandler Then
+                        AddHandler My.Application.Shutdown, AddressOf AutoSaveSettings
+                        addedHandler = True
+                    End If
+                End SyncLock
+            End If
+#End If
+            Return defaultInstance
+        End Get
+    End Property
+    
+    <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Configuration.DefaultSettingValueAttribute("PLACEHOLDER_ENCRYPTED_PASSWORD")>  _
+    Public ReadOnly Property Pwd() As String
+        Get
+            Return CType(Me("Pwd"),String)
+        End Get
+    End Property
+    
+    <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Configuration.DefaultSettingValueAttribute("VGWPF")>  _
+    Public ReadOnly Property UserName() As String
+        Get
+            Return CType(Me("UserName"),String)
+        End Get
+    End Property
+    
+    <Global.System.Configuration.UserScopedSettingAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Configuration.DefaultSettingValueAttribute("en")>  _
+    Public Property Language() As String
+        Get
+            Return CType(Me("Language"),String)
+        End Get
+        Set
+            Me("Language") = value
+        End Set
+    End Property
+    
+    <Global.System.Configuration.UserScopedSettingAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Configuration.DefaultSettingValueAttribute("Metric")>  _
+    Public Property MeasuringSystem() As String
+        Get
+            Return CType(Me("MeasuringSystem"),String)
+        End Get
+        Set
+            Me("MeasuringSystem") = value
+        End Set
+    End Property
+    
+    <Global.System.Configuration.UserScopedSettingAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Configuration.DefaultSettingValueAttribute("Metric")>  _
+    Public Property ToolingAmericanMetric() As String
+        Get
+            Return CType(Me("ToolingAmericanMetric"),String)
+        End Get
+        Set
+            Me("ToolingAmericanMetric") = value
+        End Set
+    End Property
+    
+    <Global.System.Configuration.UserScopedSettingAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Configuration.DefaultSettingValueAttribute("False")>  _
+    Public Property DisclaimerWasShown() As Boolean
+        Get
+            Return CType(Me("DisclaimerWasShown"),Boolean)
+        End Get
+        Set
+            Me("DisclaimerWasShown") = value
+        End Set
+    End Property
+    
+    <Global.System.Configuration.UserScopedSettingAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Configuration.DefaultSettingValueAttribute("en-US")>  _
+    Public Property Culture() As String
+        Get
+            Return CType(Me("Culture"),String)
+        End Get
+        Set
+            Me("Culture") = value
+        End Set
+    End Property
+End Class
+
+Namespace My
+    
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()>  _
+    Friend Module MySettingsProperty
+        
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
+        Friend ReadOnly Property Settings() As Global.Generator.MySettings
+            Get
+                Return Global.Generator.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace
