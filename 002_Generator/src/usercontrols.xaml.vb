@@ -34,5 +34,23 @@ Public Class UserControls
 
     End Sub
 
+    Private Sub scrollBar_GotKeyboardFocus(sender As Object, e As KeyboardFocusChangedEventArgs)
+        ' Focus given to the up-down itself goes on to its text box.
+        If e.NewFocus Is sender Then CType(CType(sender, Primitives.ScrollBar).Template.FindName("textBox", sender), TextBox).Focus()
+    End Sub
+
+    ''' <summary>
+    ''' Wizard rows: focus entering or leaving a row runs its view model's focus command. A row
+    ''' already taken off its page holds no view model and is skipped.
+    ''' </summary>
+    Private Sub row_GotFocus(sender As Object, e As RoutedEventArgs)
+        Dim objRow As UserControlViewModel = TryCast(CType(sender, FrameworkElement).DataContext, UserControlViewModel)
+        If objRow IsNot Nothing Then objRow.GotFocusCommand.Execute(Nothing)
+    End Sub
+
+    Private Sub row_LostFocus(sender As Object, e As RoutedEventArgs)
+        Dim objRow As UserControlViewModel = TryCast(CType(sender, FrameworkElement).DataContext, UserControlViewModel)
+        If objRow IsNot Nothing Then objRow.LostFocusCommand.Execute(Nothing)
+    End Sub
 
 End Class
