@@ -27,10 +27,6 @@ Public Class DataTableEnhanced
         If pIsFilter Then FilterColumns.Add(objColumn)
         Return objColumn
     End Function
-
-    Protected Overrides Function CreateInstance() As DataTable
-        Return New DataTableEnhanced
-    End Function
 End Class
 
 Public Class DataColumEnhanced
@@ -57,6 +53,9 @@ Public Class DataColumEnhanced
     Public Property Alignment As enmAlignment = enmAlignment.Left
 #End Region
 
+    ''' <summary>
+    ''' DataView.ToTable clones the columns through this one.
+    ''' </summary>
     Public Sub New()
     End Sub
 

@@ -1,6 +1,4 @@
 Public Interface ISettings
-    ''' <summary>
-    ''' Exposes only Save, so holders cannot read or change settings values.
-    ''' </summary>
+    Default Property Item(key As String) As Object
     Sub Save()
 End Interface

@@ -9,7 +9,7 @@ Public Class MainWindowBase
     End Sub
 
     Private Sub MainWindowBase_Initialized(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Initialized
-        AddHandler ViewModel.RequestClose, AddressOf Me.Close
+        AddHandler ViewModel.RequestClose, Sub() Me.Close()
 
         ' Help links raised through ViewModel open from here.
         AddHandler ViewModel.RequestNavigateUrl, AddressOf MainWindowBase_RequestNavigateUrl

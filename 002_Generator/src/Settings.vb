@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class Settings
     Implements ISettings
-    Public Property Item(ByVal propertyName As String) As [Object]
+    Default Public Property Item(ByVal propertyName As String) As [Object] Implements ISettings.Item
         Get
             Return My.Settings(propertyName)
         End Get

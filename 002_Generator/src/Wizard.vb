@@ -387,6 +387,18 @@ Public Class WizardViewModel
                 'When Help screen is requested
                 AddHandler objCheckAndControlViewModel.RequestNewHelpScreen, AddressOf UserControl_RequestNewHelpScreen
                 Me.CurrentPage.UserControls.Add(objCheckAndControlViewModel)
+            Case clsEnums.enmUserControl.RadialPasses
+                'Create new Wizard Item
+                Dim objRadialPassesViewModel = New RadialPassesViewModel(_objGenLogicProcess.ActiveParameter)
+                'When save command is called, call UI changes
+                AddHandler objRadialPassesViewModel.GotFocus, AddressOf UserControl_GotFocus
+                AddHandler objRadialPassesViewModel.LostFocus, AddressOf UserControl_LostFocus
+                'When choicechanged event is raised from Full Display User Control, 
+                AddHandler objRadialPassesViewModel.ChoiceChanged, AddressOf UserControl_ChoiceChanged
+                AddHandler objRadialPassesViewModel.ChoiceMade, AddressOf UserControl_ChoiceMade
+                'When Help screen is requested
+                AddHandler objRadialPassesViewModel.RequestNewHelpScreen, AddressOf UserControl_RequestNewHelpScreen
+                Me.CurrentPage.UserControls.Add(objRadialPassesViewModel)
             ' An unknown control type adds no row.
             Case Else
 
