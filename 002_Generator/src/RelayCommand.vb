@@ -1,47 +1,23 @@
 Imports System.Windows.Input
 
 ''' <summary>
-''' Runs the given Sub on Execute. Without a CanExecute function it can always execute. Its
-''' CanExecuteChanged is the CommandManager's RequerySuggested, so bound controls requery on input.
+''' A RelayCommand(Of T) whose parameter is passed on as it is.
 ''' </summary>
 Public Class RelayCommand
-    Implements ICommand
-
-#Region "Properties"
-    Private ReadOnly _objExecute As Action(Of Object)
-    Private ReadOnly _objCanExecute As Predicate(Of Object)
-#End Region
+    Inherits RelayCommand(Of Object)
 
 #Region "Constructors"
     Public Sub New(objExecute As Action(Of Object), Optional objCanExecute As Predicate(Of Object) = Nothing)
-        _objExecute = objExecute
-        _objCanExecute = objCanExecute
+        MyBase.New(objExecute, objCanExecute)
     End Sub
 #End Region
-
-    Public Custom Event CanExecuteChanged As EventHandler Implements ICommand.CanExecuteChanged
-        AddHandler(value As EventHandler)
-            AddHandler CommandManager.RequerySuggested, value
-        End AddHandler
-        RemoveHandler(value As EventHandler)
-            RemoveHandler CommandManager.RequerySuggested, value
-        End RemoveHandler
-        RaiseEvent(sender As Object, e As EventArgs)
-        End RaiseEvent
-    End Event
-
-    Public Function CanExecute(parameter As Object) As Boolean Implements ICommand.CanExecute
-        Return _objCanExecute Is Nothing OrElse _objCanExecute(parameter)
-    End Function
-
-    Public Sub Execute(parameter As Object) Implements ICommand.Execute
-        _objExecute(parameter)
-    End Sub
 
 End Class
 
 ''' <summary>
-''' As RelayCommand, with the parameter cast to T.
+''' Runs the given Sub on Execute, with the parameter cast to T. Without a CanExecute function it
+''' can always execute. Its CanExecuteChanged is the CommandManager's RequerySuggested, so bound
+''' controls requery on input.
 ''' </summary>
 Public Class RelayCommand(Of T)
     Implements ICommand
