@@ -111,11 +111,14 @@ Public Class DBControllerTests
     <Fact>
     Public Sub Language_RoundTripsThroughTheSavedSetting()
         Dim objRequester As clsRequester = LogIn(clsEnums.enmLanguage.English)
-        Dim objLanguages As clsComboList = New GenLogic.Process(clsEnums.enmOperator.Solrotor, objRequester).LanguageList
+        Dim objProcess As New GenLogic.Process(clsEnums.enmOperator.Solrotor, objRequester)
+        Dim objLanguages As clsComboList = objProcess.LanguageList
         ' The menu selects the saved language (default "en"), saves its Key.ToString() and reads the
         ' culture back by that code.
         Assert.Equal("English", objLanguages.FindByKey(clsEnums.TranslateEnmLanguage("en")).Key.ToString())
         Assert.True(objLanguages.Count > 1)
+        ' The menu's ComboBox shows a second read of the list: the member found must be one of its items.
+        Assert.Contains(objLanguages.FindByKey(clsEnums.TranslateEnmLanguage("en")), objProcess.LanguageList)
         For Each objMember As clsComboListMember In objLanguages
             Dim strSaved As String = objMember.Key.ToString()
             Assert.Same(objMember, objLanguages.FindByKey(clsEnums.TranslateEnmLanguage(strSaved)))

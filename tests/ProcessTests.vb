@@ -187,6 +187,9 @@ Public Class ProcessTests
         Assert.Equal({"0.613", "0.868", "1.063", "1.227"}, objChoice.HelpDisplayGridData.Rows.Cast(Of DataRow).Select(Function(objRow) CStr(objRow("Depth"))))
         Assert.Equal("0.613", CStr(objChoice.HelpDisplayGridData.Rows(0)("Infeed")))
         Assert.False(fncGrid(0, objChoice).isOK)
+        ' The header panel shows the parameter's text as it stands; the help grid fills {0} in the choice's.
+        Assert.DoesNotContain("{0}", objProcess.ActiveParameter.MainText)
+        Assert.EndsWith(". {0} passes.", objChoice.MainText)
 
         objProcess = Start(clsEnums.enmToolingSystem.TM)
         Answer(objProcess, 1)

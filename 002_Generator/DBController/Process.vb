@@ -27,6 +27,9 @@ Namespace GenLogic
         Private _objActiveParameter As clsParameter
         Private _objGeneratedObject As GeneratedObject
         Private _bolIsComplete As Boolean
+        Private _objLanguageList As clsComboList
+        Private _objMeasuringSystemList As clsComboList
+        Private _objToolingAmericanMetricList As clsComboList
         Private Const _strIdent As String = "DBC-GenLogic-Process"
 #End Region
 
@@ -62,23 +65,30 @@ Namespace GenLogic
         ''' </summary>
         Public ReadOnly Property LanguageList As clsComboList
             Get
-                Dim objList As New clsComboList
-                For Each objRow As DataRow In ccData.Rows("Language")
-                    objList.Add(New clsComboListMember(CType(CInt(ccData.Text(objRow, "ID")), clsEnums.enmLanguage), ccData.Text(objRow, "Name")))
-                Next
-                Return objList
+                If _objLanguageList Is Nothing Then
+                    _objLanguageList = New clsComboList
+                    For Each objRow As DataRow In ccData.Rows("Language")
+                        _objLanguageList.Add(New clsComboListMember(CType(CInt(ccData.Text(objRow, "ID")), clsEnums.enmLanguage), ccData.Text(objRow, "Name")))
+                    Next
+                End If
+                Return _objLanguageList
             End Get
         End Property
 
+        ''' <summary>
+        ''' Built once, like LanguageList, so a member found in it is an item of the list a menu shows.
+        ''' </summary>
         Public ReadOnly Property MeasuringSystemList As clsComboList
             Get
-                Return MeasuringSystemComboList()
+                If _objMeasuringSystemList Is Nothing Then _objMeasuringSystemList = MeasuringSystemComboList()
+                Return _objMeasuringSystemList
             End Get
         End Property
 
         Public ReadOnly Property ToolingAmericanMetricList As clsComboList
             Get
-                Return MeasuringSystemComboList()
+                If _objToolingAmericanMetricList Is Nothing Then _objToolingAmericanMetricList = MeasuringSystemComboList()
+                Return _objToolingAmericanMetricList
             End Get
         End Property
 
@@ -278,7 +288,7 @@ Namespace GenLogic
             ' A typed or entered answer with no rows of its own gets one alternative made of the
             ' parameter's texts.
             If objAlternatives.Count = 0 AndAlso objParameter.UserControl <> clsEnums.enmUserControl.ComboBox AndAlso ccData.Text(objRow, "Rule") <> "Tool" Then
-                objAlternatives.Add(New clsAlternative With {.ID = 1, .SortOrder = 1, .ValueText = objParameter.NameText, .HeaderText = objParameter.HeaderText, .MainText = objParameter.MainText, .PictureFileName = ccData.Text(objRow, "Picture")})
+                objAlternatives.Add(New clsAlternative With {.ID = 1, .SortOrder = 1, .ValueText = objParameter.NameText, .HeaderText = objParameter.HeaderText, .MainText = (objParameter.MainText & " " & ccData.Text(objRow, "AlternativeMainText")).Trim(), .PictureFileName = ccData.Text(objRow, "Picture")})
             End If
 
             Select Case ccData.Text(objRow, "Rule")

@@ -176,6 +176,31 @@ Public Class Helpers
         Return strUIText
     End Function
 
+#Region "Attached properties"
+    ''' <summary>
+    ''' The page a WebBrowser shows, bound as local:Helpers.Html="{Binding ...}". NavigateToString
+    ''' refuses an empty string, so Nothing or "" shows a blank page.
+    ''' </summary>
+    Public Shared ReadOnly HtmlProperty As DependencyProperty = DependencyProperty.RegisterAttached("Html", GetType(String), GetType(Helpers), New PropertyMetadata(Nothing, AddressOf Html_Changed))
+
+    Public Shared Function GetHtml(ByVal objElement As DependencyObject) As String
+        Return objElement.GetValue(HtmlProperty)
+    End Function
+
+    Public Shared Sub SetHtml(ByVal objElement As DependencyObject, ByVal value As String)
+        objElement.SetValue(HtmlProperty, value)
+    End Sub
+
+    Private Shared Sub Html_Changed(ByVal objElement As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)
+        Dim objBrowser As System.Windows.Controls.WebBrowser = objElement
+        If String.IsNullOrEmpty(e.NewValue) Then
+            objBrowser.Navigate("about:blank")
+        Else
+            objBrowser.NavigateToString(e.NewValue)
+        End If
+    End Sub
+#End Region
+
 End Class
 
 ''' <summary>
