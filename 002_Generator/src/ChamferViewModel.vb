@@ -42,7 +42,7 @@ Public Class ChamferViewModel
             Return _SelectedItem
         End Get
         Set(value As clsAlternative)
-            If SelectedItem IsNot NullAlternative Then
+            If value IsNot NullAlternative Then
                 _SelectedItem = value
                 OnPropertyChanged("SelectedItem")
                 IsDefaultChoice = False
@@ -244,6 +244,8 @@ Public Class ChamferViewModel
 
         End Try
 
+        ' With no choice yet the boxes stay empty until an alternative is picked.
+        If Choice Is Nothing Then Return
         _txt1Text = CType(Choice.Value.Split("#")(1), String)
         _txt2Text = CType(Choice.Value.Split("#")(2), String)
         _txt3Text = CType(Choice.Value.Split("#")(3), String)
@@ -277,10 +279,10 @@ Public Class ChamferViewModel
     End Property
 
     ''' <summary>
-    ''' Accept stays disabled while any field has an error.
+    ''' Accept stays disabled while any field has an error or no alternative is picked.
     ''' </summary>
     Protected Overrides Function CanExecuteAccept(param As Object) As Boolean
-        Return Not [Errors].HasErrors
+        Return Not [Errors].HasErrors AndAlso SelectedItem IsNot NullAlternative
     End Function
 
     Protected Overrides Sub ExecuteAccept(parm As Object)

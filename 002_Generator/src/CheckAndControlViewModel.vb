@@ -218,8 +218,8 @@ Public Class CheckAndControlViewModel
             Dim strLocal As String = ""
             If Not IsChecked Then
 
-                ' Checked=False -> Value=Disabled
-                strLocal = "F" & Choice.Value.Substring(1)
+                ' Checked=False -> Value=Disabled, for example "F#5c#2.5"
+                strLocal = "F#" & Value.ToString & If(IsUDEnabled, "", "c") & "#" & Amount
 
                 Choice.Value = strLocal
             Else

@@ -83,9 +83,11 @@ Public Class ImageResizer
     If objImageSource IsNot Nothing Then
 
       ' Size takes whole pixels, so fractional widths and heights are rounded.
-      Dim objResizedImageGDI As System.Drawing.Bitmap = DBController.ccHelper.ResizeBitmap(ImageWpfToGDI(objImageSource), New System.Drawing.Size(w, h))
+      ' Both GDI+ images are released once the WPF copy is made.
+      Using objImageGDI As System.Drawing.Image = ImageWpfToGDI(objImageSource), objResizedImageGDI As System.Drawing.Bitmap = DBController.ccHelper.ResizeBitmap(objImageGDI, New System.Drawing.Size(w, h))
 
-      objNewImage = ImageGDIToWpf(objResizedImageGDI)
+        objNewImage = ImageGDIToWpf(objResizedImageGDI)
+      End Using
     End If
 
 
@@ -106,6 +108,8 @@ Public Class ImageResizer
     bmp.Frames.Add(BitmapFrame.Create(TryCast(image, BitmapSource)))
     bmp.Save(memoryStream)
     memoryStream.Flush()
+    ' Rewind so Image.FromStream reads the bitmap from its first byte.
+    memoryStream.Position = 0
     Return System.Drawing.Image.FromStream(memoryStream)
   End Function
 

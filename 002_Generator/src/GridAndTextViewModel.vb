@@ -23,9 +23,9 @@ Public Class GridAndTextViewModel
             Return _SelectedItem
         End Get
         Set(value As DataRowView)
-            ' If the row's key matches the owner's current selection, nothing changes: no
-            ' field update and no notification.
-            If _Owner.SelectedItem.ValueText = CStr(value("Key")) Then Exit Property
+            ' If the selection is cleared or the row's key matches the owner's current selection,
+            ' nothing changes: no field update and no notification.
+            If value Is Nothing OrElse _Owner.SelectedItem.ValueText = CStr(value("Key")) Then Exit Property
 
             _SelectedItem = value
 

@@ -239,23 +239,21 @@ Partial Public Class MainWindowViewModel
 
             Dim objFault As DBController.clsFault = _objGenLogicProcess.SetMeasuringSystem(enuMeasuringSystem, Helpers.Requester)
 
-            ' On a fault the constructor ends here. The tooling setting is not applied, and
-            ' the wizard, menu and selection view models stay Nothing.
+            ' On a fault the process keeps its default (Metric), and the child view models are
+            ' still built, so the menu that the fault points to can be opened.
             If Not objFault.isOK Then
 
                 DialogService.ShowFault(objFault)
-                Exit Sub
             End If
 
             '________________
 
             objFault = _objGenLogicProcess.SetToolingAmericanMetric(enuToolingAmericanMetric, Helpers.Requester)
 
-            ' A fault here also ends the constructor before the child view models are created.
+            ' A fault here is shown the same way.
             If Not objFault.isOK Then
 
                 DialogService.ShowFault(objFault)
-                Exit Sub
             End If
 
         End If

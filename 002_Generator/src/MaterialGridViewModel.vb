@@ -60,8 +60,8 @@ Public Class MaterialGridViewModel
         End Get
         Set(value As KeyValuePair(Of String, String))
             ' The assignment is skipped when the owner already shows this key. This stops the
-            ' owner's change from feeding back here.
-            If _Owner.SelectedItem.ValueText <> value.Key Then
+            ' owner's change from feeding back here. An owner with no selection takes the key.
+            If _Owner.SelectedItem Is Nothing OrElse _Owner.SelectedItem.ValueText <> value.Key Then
                 _SelectedItem = value
                 _Owner.SelectedItem = _Owner.Alternatives.Find(Function(objAlternative) objAlternative.ValueText = value.Key)
                 OnPropertyChanged("SelectedItem")
@@ -102,7 +102,8 @@ Public Class MaterialGridViewModel
             _CurrentTab = _Tabs(0)
         End If
 
-        AddHandler _Owner.PropertyChanged, New PropertyChangedEventHandler(AddressOf Owner_PropertyChanged)
+        ' A weak subscription, so the long-lived owner does not keep replaced grids alive.
+        PropertyChangedEventManager.AddHandler(_Owner, AddressOf Owner_PropertyChanged, String.Empty)
 
         ' The dictionary is copied, so removing "Header" leaves the caller's dictionary unchanged.
         _MaterialsDict = New Dictionary(Of String, String)(objMaterialsDict)

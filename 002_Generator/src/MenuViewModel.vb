@@ -195,7 +195,6 @@ Partial Public Class MenuViewModel
         ' Compared before the language setting is overwritten. A change switches to the full
         ' restart path below.
         Dim blnRestartFully As Boolean = (Me.Settings("Language") <> SelectedLanguage.Key.ToString())
-        Me.Settings("Language") = SelectedLanguage.Key.ToString()
         Me.Settings("MeasuringSystem") = Me.SelectedMeasuringSystem.Key.ToString()
         Me.Settings("ToolingAmericanMetric") = Me.SelectedToolingAmericanMetric.Key.ToString()
 
@@ -207,7 +206,8 @@ Partial Public Class MenuViewModel
             If Not objFault.isOK Then
                 Me.DialogService.ShowFault(objFault)
                 ' Returning here skips Save and leaves the window open. The values assigned
-                ' above stay only in memory.
+                ' above stay only in memory; the language is not yet changed, so a second save
+                ' tries it again.
                 Return
             Else
                 ' An empty culture falls back to en-US, and the user is told.
@@ -219,6 +219,7 @@ Partial Public Class MenuViewModel
                 End If
             End If
         End If
+        Me.Settings("Language") = SelectedLanguage.Key.ToString()
 
         ' Saved before the window closes and before any restart is requested.
         Me.Settings.Save()

@@ -21,7 +21,8 @@ Public Class PhotoAndGridViewModel
     ReadOnly Property MainText() As String
         Get
             ' Recomputed on every read. For example, "{0} grades" with 12 grid rows becomes
-            ' "12 grades".
+            ' "12 grades". Without a grid the text is returned as it is.
+            If _HelpDisplayGridData Is Nothing Then Return _MainText
             Return _MainText.Replace("{0}", _HelpDisplayGridData.Rows.Count.ToString)
         End Get
     End Property

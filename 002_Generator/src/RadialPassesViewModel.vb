@@ -107,8 +107,8 @@ Public Class RadialPassesViewModel
     End Sub
 
     Protected Overrides Function CanExecuteAccept(param As Object) As Boolean
-        ' With no selection IsMultiRadialPass is False, so this also returns True.
-        Return (Not String.IsNullOrEmpty(Text) AndAlso SelectedItem IsNot NullAlternative) OrElse Not IsMultiRadialPass
+        ' With no selection there is nothing to accept; a multi-pass selection also needs a text.
+        Return SelectedItem IsNot NullAlternative AndAlso (Not String.IsNullOrEmpty(Text) OrElse Not IsMultiRadialPass)
     End Function
 
     Protected Overrides Sub ExecuteAccept(parm As Object)

@@ -37,6 +37,8 @@ Public Class SummaryService
             ' Opens a new Explorer window with the HTML file selected.
             Process.Start("explorer.exe", " /n,/select," & strHtmlFileName)
         Catch ex As Exception
+            ' A file that could not be written is reported, so the user knows it was not saved.
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 

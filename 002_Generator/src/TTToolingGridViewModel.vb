@@ -238,8 +238,9 @@ Public Class TTToolingGridViewModel
             Dim strText As String = ""
             For Each objFilter As [Filter] In Me
                 ' Each non-"All" filter adds an AND term with doubled quotes, for example " AND A
-                ' = 'x' AND B = 'y'". Column names are inserted unbracketed.
-                strText &= If(objFilter.SelectedFilter <> TTToolingGridViewModel.Filter.AllText, $" AND {objFilter.ColumnName} = '{Replace(objFilter.SelectedFilter, "'", "''")}'", "")
+                ' = 'x' AND B = 'y'". Column names are inserted unbracketed. The empty choice
+                ' stands for rows with no value and gives " AND A IS NULL".
+                strText &= If(objFilter.SelectedFilter <> TTToolingGridViewModel.Filter.AllText, If(objFilter.SelectedFilter = "", $" AND {objFilter.ColumnName} IS NULL", $" AND {objFilter.ColumnName} = '{Replace(objFilter.SelectedFilter, "'", "''")}'"), "")
             Next
 
             ' Strips the leading " AND ". An empty string removes the filter.
