@@ -4,8 +4,6 @@ Imports System.IO
 Imports DBController
 Imports System.Drawing
 Imports System.ComponentModel
-Imports Xceed.Wpf.Toolkit.Themes
-Imports Xceed.Wpf.Toolkit.Core.Utilities
 Imports System.Xml.XPath
 Imports System.Xml.Serialization
 

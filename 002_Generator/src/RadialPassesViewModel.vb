@@ -1,5 +1,4 @@
 Imports DBController
-Imports DBController.Helpers
 Public Class RadialPassesViewModel
     Inherits UserControlViewModel
 

@@ -4,7 +4,6 @@ Imports System.ComponentModel
 Imports System.Windows.Data
 Imports System.Windows.Input
 Imports DBController
-Imports DBController.Helpers
 
 Public Class TMToolingGridViewModel
     Inherits UserControlViewModel

@@ -3,7 +3,6 @@ Imports System.ComponentModel
 Imports System.Windows.Data
 Imports System.Windows.Input
 Imports DBController
-Imports DBController.Helpers
 Public Class TTToolingGridViewModel
     Inherits UserControlViewModel
 

@@ -2,8 +2,6 @@ Option Strict On
 Option Explicit On
 Option Infer Off
 
-Imports Generator.DBController
-
 ''' <summary>
 ''' Base for the view models. PropertyChanged is per instance, but the other events are Shared, so a
 ''' handler added once receives the request from whichever view model raises it.

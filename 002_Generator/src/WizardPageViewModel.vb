@@ -1,6 +1,5 @@
 Imports System.Collections.ObjectModel
 Imports System.Collections.Specialized
-Imports Generator.DBController
 
 Public Class WizardPageViewModel
     Inherits ViewModel
