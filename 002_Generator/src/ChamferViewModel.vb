@@ -51,13 +51,13 @@ Public Class ChamferViewModel
                 ' Field 0 of the value is the mode, and fields 1 to 3 fill the boxes. For example,
                 ' "1#2.5#2.0#45" gives mode "1" and texts "2.5", "2.0" and "45". A value with
                 ' fewer than four fields throws here.
-                _txt1Text = CType(SelectedItem.Value.Split("#")(1), String)
-                _txt2Text = CType(SelectedItem.Value.Split("#")(2), String)
-                _txt3Text = CType(SelectedItem.Value.Split("#")(3), String)
+                _txt1Text = SelectedItem.Value.Split("#")(1)
+                _txt2Text = SelectedItem.Value.Split("#")(2)
+                _txt3Text = SelectedItem.Value.Split("#")(3)
 
                 ' Mode "0" locks all three boxes and accepts at once. Any other mode leaves only
                 ' txt2 read-only, because txt3Validate computes txt2.
-                Select Case CType(SelectedItem.Value.Split("#")(0), String)
+                Select Case SelectedItem.Value.Split("#")(0)
 
                     Case "0"
 
@@ -237,20 +237,20 @@ Public Class ChamferViewModel
         ' If ExtraText has fewer than three fields, the exception is swallowed and the missing
         ' labels stay Nothing.
         Try
-            _txt1Label = CType((objParameter.ExtraText.Split("#")(0)), String)
-            _txt2Label = CType((objParameter.ExtraText.Split("#")(1)), String)
-            _txt3Label = CType((objParameter.ExtraText.Split("#")(2)), String)
+            _txt1Label = objParameter.ExtraText.Split("#")(0)
+            _txt2Label = objParameter.ExtraText.Split("#")(1)
+            _txt3Label = objParameter.ExtraText.Split("#")(2)
         Catch ex As Exception
 
         End Try
 
         ' With no choice yet the boxes stay empty until an alternative is picked.
         If Choice Is Nothing Then Return
-        _txt1Text = CType(Choice.Value.Split("#")(1), String)
-        _txt2Text = CType(Choice.Value.Split("#")(2), String)
-        _txt3Text = CType(Choice.Value.Split("#")(3), String)
+        _txt1Text = Choice.Value.Split("#")(1)
+        _txt2Text = Choice.Value.Split("#")(2)
+        _txt3Text = Choice.Value.Split("#")(3)
 
-        Select Case CType(Choice.Value.Split("#")(0), String)
+        Select Case Choice.Value.Split("#")(0)
 
             Case "0"
 
@@ -291,7 +291,7 @@ Public Class ChamferViewModel
         Choice = SelectedItem
         ' The mode is kept from the selected alternative and the three current texts are appended,
         ' for example "1#2.5#2.0000#45".
-        Choice.Value = CType(Choice.Value.Split("#")(0), String) & "#" & txt1Text & "#" & txt2Text & "#" & txt3Text
+        Choice.Value = Choice.Value.Split("#")(0) & "#" & txt1Text & "#" & txt2Text & "#" & txt3Text
 
         OnChoiceMade()
 
@@ -346,7 +346,7 @@ Public Class ChamferViewModel
                 'за да може да се калкулира правилно.
 
 
-                Dim bcGen As DBController.GenLogic.GeneratedObject = CType(CType(Me.Parameter.PassThroughObject, Dictionary(Of String, Object))("GeneratedObject"), DBController.GenLogic.GeneratedObject)
+                Dim bcGen As DBController.GenLogic.GeneratedObject = CType(Me.Parameter.PassThroughObject("GeneratedObject"), DBController.GenLogic.GeneratedObject)
                 Dim strLengthofChamfer_txt3 As String
                 Dim decLengthOfChamfer_txt2 As Decimal
                 Dim decInputLength_txt1 As Decimal = CDec(txt1Text)

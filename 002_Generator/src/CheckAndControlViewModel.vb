@@ -166,7 +166,7 @@ Public Class CheckAndControlViewModel
 
             ' The grid callback is read from PassThroughObject. When it reports not OK, the help
             ' screen is left unchanged.
-            Dim objReturn As clsFault = CType(CType(Parameter.PassThroughObject, Dictionary(Of String, Object))("pCreateGridInAlternative#Func(Of Boolean, Integer, String, clsAlternative, clsFault)"), Func(Of Boolean, Integer, String, clsAlternative, clsFault)).Invoke(IsChecked, Value, strValue, Choice)
+            Dim objReturn As clsFault = CType(Parameter.PassThroughObject("pCreateGridInAlternative#Func(Of Boolean, Integer, String, clsAlternative, clsFault)"), Func(Of Boolean, Integer, String, clsAlternative, clsFault)).Invoke(IsChecked, Value, strValue, Choice)
 
             If objReturn.isOK = False Then
                 Exit Sub

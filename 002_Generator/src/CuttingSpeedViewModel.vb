@@ -92,15 +92,15 @@ Public Class CuttingSpeedViewModel
         MyBase.New(objParameter)
 
         Try
-            _CuttingSpeedLabel = CType((objParameter.ExtraText.Split("#")(0)), String)
-            _RPMLabel = CType((objParameter.ExtraText.Split("#")(1)), String)
+            _CuttingSpeedLabel = objParameter.ExtraText.Split("#")(0)
+            _RPMLabel = objParameter.ExtraText.Split("#")(1)
         Catch ex As Exception
 
         End Try
 
         ' Both callbacks must be present in PassThroughObject. A missing key throws.
-        _ConvertToSpindleSpeed = CType(CType(objParameter.PassThroughObject, Dictionary(Of String, Object))("pConvertToSpindleSpeed#Func(Of Decimal, Decimal)"), Func(Of Decimal, Decimal))
-        _ConvertToCuttingSpeed = CType(CType(objParameter.PassThroughObject, Dictionary(Of String, Object))("pConvertToCuttingSpeed#Func(Of Decimal, Decimal)"), Func(Of Decimal, Decimal))
+        _ConvertToSpindleSpeed = CType(objParameter.PassThroughObject("pConvertToSpindleSpeed#Func(Of Decimal, Decimal)"), Func(Of Decimal, Decimal))
+        _ConvertToCuttingSpeed = CType(objParameter.PassThroughObject("pConvertToCuttingSpeed#Func(Of Decimal, Decimal)"), Func(Of Decimal, Decimal))
 
         If Choice IsNot Nothing Then
             ' This goes through the setter so RPM is computed too. A stored 0 equals the initial

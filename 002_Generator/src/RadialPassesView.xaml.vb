@@ -40,7 +40,7 @@ Partial Public Class RadialPassesView
             cbo.SelectedItem = DirectCast(DirectCast(sender, ComboBoxItem).Content, clsAlternative)
             cbo.IsDropDownOpen = False
             ' Marking the key handled keeps the combo box from also acting on this Enter.
-            e.Handled() = True
+            e.Handled = True
         End If
     End Sub
 
@@ -48,7 +48,7 @@ Partial Public Class RadialPassesView
         ' The cast and selection here follow the same rule as the Enter handler.
         cbo.SelectedItem = DirectCast(DirectCast(sender, ComboBoxItem).Content, clsAlternative)
         cbo.IsDropDownOpen = False
-        e.Handled() = True
+        e.Handled = True
     End Sub
 
 End Class

@@ -17,7 +17,7 @@ Public Class TMToolingGridView
             Exit Sub
         End If
 
-        MyColumn.Header = DirectCast(ColumnInfo, System.Data.DataColumn).Caption
+        MyColumn.Header = ColumnInfo.Caption
 
         Dim AlignStyle As TextAlignment
 

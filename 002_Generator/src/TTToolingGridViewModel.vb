@@ -95,7 +95,7 @@ Public Class TTToolingGridViewModel
     Public ReadOnly Property ResetFiltersCommand As ICommand
         Get
             If _cmdResetFiltersCommand Is Nothing Then
-                _cmdResetFiltersCommand = New RelayCommand(New Action(Of Object)(AddressOf ExecuteResetFilters))
+                _cmdResetFiltersCommand = New RelayCommand(AddressOf ExecuteResetFilters)
             End If
 
             Return _cmdResetFiltersCommand

@@ -19,7 +19,7 @@ Public Class ThreadDimensionsView
             Exit Sub
         End If
 
-        MyColumn.Header = CType(ColumnInfo, System.Data.DataColumn).Caption
+        MyColumn.Header = ColumnInfo.Caption
 
         ' If Alignment matches no case, this stays at its default, TextAlignment.Left.
         Dim AlignStyle As TextAlignment

@@ -31,7 +31,7 @@ Public Class ToolingSystemSelectionView
             If _objViewModel.IsToolingSystemShown Then
                 ' Selection is skipped when the system is not shown. The timer still stops, so it
                 ' ticks at most once.
-                _objViewModel.SelectCommand.Execute((objTimer.Tag))
+                _objViewModel.SelectCommand.Execute(objTimer.Tag)
             End If
             objTimer.Stop()
         End If

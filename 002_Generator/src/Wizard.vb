@@ -516,7 +516,7 @@ Public Class WizardViewModel
         If objAlternative Is Nothing Then Exit Sub
         objUserControl = CType(sender, UserControlViewModel)
         Dim objParameter As clsParameter = objUserControl.Parameter
-        Select Case CType(sender, UserControlViewModel).Parameter.HelpScreenControl
+        Select Case objParameter.HelpScreenControl
             Case clsEnums.enmHelpScreenControl.PhotoText
                 ' The old help screen is cleared first, so a failed Set leaves no stale help on
                 ' display.
