@@ -36,7 +36,7 @@ Module Module1
             PrintLine(1, "--- Ativity log of RunExcelMacro.exe ver.:" & _appVersion & " --- (" & Date.Now.ToString & ")")
             PrintLine(1, "")
             FileClose(1)
-            LogPrint("CommandLineArgs=" & Command().ToString)
+            LogPrint("CommandLineArgs=" & Command())
             LogPrint("My.Application.CommandLineArgs.Count=" & My.Application.CommandLineArgs.Count.ToString)
         End If
 
