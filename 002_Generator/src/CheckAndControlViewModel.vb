@@ -112,42 +112,41 @@ Public Class CheckAndControlViewModel
         _ValueText = Choice.ValueText
 
 
-        ' These locals shadow the fields, so the whole value is parsed before any field is set.
-        ' The Me. prefix reaches the fields.
-        Dim _IsChecked As Boolean
-        Dim _Value As Integer
-        Dim _IsUDEnabled As Boolean
-        Dim _Amount As Decimal
+        ' The whole value is parsed into these locals before any field is set.
+        Dim bolIsChecked As Boolean
+        Dim intValue As Integer
+        Dim bolIsUDEnabled As Boolean
+        Dim decAmount As Decimal
 
         Select Case Choice.Value.Split("#")(0)
             Case "T"
-                _IsChecked = True
+                bolIsChecked = True
             Case Else
-                _IsChecked = False
+                bolIsChecked = False
         End Select
 
         ' A "c" after the first character marks the value and is removed before parsing. For
         ' example, "T#5c#2.5" gives checked, 5 and amount "2.5".
         Dim strTemp As String = Choice.Value.Split("#")(1)
         If strTemp.IndexOf("c") > 0 Then
-            _IsUDEnabled = True
+            bolIsUDEnabled = True
             strTemp = strTemp.Replace("c", "")
         Else
-            _IsUDEnabled = False
+            bolIsUDEnabled = False
         End If
-        _Value = CInt(strTemp)
+        intValue = CInt(strTemp)
 
         strTemp = Choice.Value.Split("#")(2)
         ' The amount is parsed as Decimal and then turned back into a string, which normalises its
         ' format.
-        _Amount = CDec(strTemp)
+        decAmount = CDec(strTemp)
 
-        Me._IsChecked = _IsChecked
-        Me._Value = _Value
+        Me._IsChecked = bolIsChecked
+        Me._Value = intValue
         ' The flag is stored inverted, so a "c" gives IsUDEnabled False. ExecuteAccept appends "c"
         ' when IsUDEnabled is False, which keeps the marker on the round trip.
-        Me._IsUDEnabled = Not (_IsUDEnabled)
-        Me._Amount = _Amount.ToString
+        Me._IsUDEnabled = Not (bolIsUDEnabled)
+        Me._Amount = decAmount.ToString
 
     End Sub
 

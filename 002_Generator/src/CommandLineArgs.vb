@@ -9,11 +9,11 @@ Public Class CommandLineArgs
   Public Function GetArgs() As String() Implements ICommandLineArgs.GetArgs
     'http://msdn.microsoft.com/en-us/library/system.appdomainsetup.activationarguments.aspx
 
-    Dim arar() As String = Nothing
-    Dim objActAr = AppDomain.CurrentDomain.SetupInformation.ActivationArguments
-    If objActAr IsNot Nothing Then arar = objActAr.ActivationData
+    Dim astrArgs() As String = Nothing
+    Dim objActivationArguments = AppDomain.CurrentDomain.SetupInformation.ActivationArguments
+    If objActivationArguments IsNot Nothing Then astrArgs = objActivationArguments.ActivationData
 
-    Return arar
+    Return astrArgs
   End Function
 
 

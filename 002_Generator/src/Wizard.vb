@@ -253,9 +253,9 @@ Public Class WizardViewModel
 #Region "Private Functions"
     Private Sub CreatePages()
         '1. page 0 toegevoegd niet aanwezig in combobox
-        Dim objPage0 As WizardPageViewModel, objPage As WizardPageViewModel
+        Dim objPage0 As WizardPageViewModel, objPage1 As WizardPageViewModel
         objPage0 = New WizardPageViewModel(GenLogicProcess, clsEnums.enmTask.ToolingSystem)
-        objPage = New WizardPageViewModel(GenLogicProcess, clsEnums.enmTask.Material)
+        objPage1 = New WizardPageViewModel(GenLogicProcess, clsEnums.enmTask.Material)
         Dim objPage2 As WizardPageViewModel
         objPage2 = New WizardPageViewModel(GenLogicProcess, clsEnums.enmTask.Tooling)
         Dim objPage3 As WizardPageViewModel
@@ -264,7 +264,7 @@ Public Class WizardViewModel
         objPage4 = New WizardPageViewModel(GenLogicProcess, clsEnums.enmTask.Summary)
         'Als we standard pages nodig hebben refereren aan step ipv WizardPageViewModel
         'Vaststellen welk pad het is. We werken met gewone pagina en verzamelings pagina's
-        _objTaskPages = New TaskPages From {objPage0, objPage, objPage2, objPage3, objPage4}
+        _objTaskPages = New TaskPages From {objPage0, objPage1, objPage2, objPage3, objPage4}
     End Sub
 
     Private Sub AddUIRow()
@@ -607,20 +607,20 @@ Public Class WizardViewModel
         Select Case objParameter.HelpScreenControl
             Case clsEnums.enmHelpScreenControl.Grid
                 ' Rebuilt on every focus from the parameter and the generated object.
-                Dim thread = New ThreadDimensionsViewModel(PrivateLabel)
-                thread.Set(objParameter, _objGenLogicProcess.GeneratedObject)
-                HelpScreen = thread
+                Dim objThreadDimensions = New ThreadDimensionsViewModel(PrivateLabel)
+                objThreadDimensions.Set(objParameter, _objGenLogicProcess.GeneratedObject)
+                HelpScreen = objThreadDimensions
 
             Case clsEnums.enmHelpScreenControl.MaterialGroupGrid
                 ' A Static local is initialised only on the first run of this line for this
                 ' instance; later focus events reuse that same dictionary even if the active
                 ' parameter has changed.
-                Static dict1 As Dictionary(Of String, String) = CType(_objGenLogicProcess.ActiveParameter.PassThroughObject("Dictionary(Of String, String)"), Dictionary(Of String, String))
+                Static objMaterialsDict As Dictionary(Of String, String) = CType(_objGenLogicProcess.ActiveParameter.PassThroughObject("Dictionary(Of String, String)"), Dictionary(Of String, String))
 
                 ' An existing material grid is kept rather than rebuilt. The sender must be a
                 ' ComboBoxViewModel or the cast throws InvalidCastException.
                 If Not TypeOf (HelpScreen) Is MaterialGridViewModel Then
-                    Dim objMaterialGroup = New MaterialGridViewModel(dict1, CType(sender, ComboBoxViewModel))
+                    Dim objMaterialGroup = New MaterialGridViewModel(objMaterialsDict, CType(sender, ComboBoxViewModel))
                     HelpScreen = objMaterialGroup
                     IsHelpSupressed = True
                 End If

@@ -5,16 +5,16 @@ Public Class UserControls
         Dim tbox As TextBox = CType(sender, TextBox)
         ' Assumes the TextBox lives in a ScrollBar template. Its text is compared with that
         ' ScrollBar's Value.
-        Dim sd As Primitives.ScrollBar = CType(tbox.TemplatedParent, Primitives.ScrollBar)
+        Dim objScrollBar As Primitives.ScrollBar = CType(tbox.TemplatedParent, Primitives.ScrollBar)
 
         'Fehler ausschliessen!
-        Dim plzVal As Integer
+        Dim intValue As Integer
         ' Text that is not an integer is cleared. Empty text is left alone.
-        If Not String.IsNullOrEmpty(tbox.Text) AndAlso Not Integer.TryParse(tbox.Text, plzVal) Then
+        If Not String.IsNullOrEmpty(tbox.Text) AndAlso Not Integer.TryParse(tbox.Text, intValue) Then
             tbox.Text = ""
         End If
 
-        If tbox.Text <> sd.Value.ToString Then
+        If tbox.Text <> objScrollBar.Value.ToString Then
             Dim bIn = tbox.GetBindingExpression(TextBox.TextProperty)
             bIn.UpdateSource()
 
