@@ -13,7 +13,6 @@ Class Application
     ''' all windows format with it.
     ''' </summary>
     Private Sub Application_Startup(sender As Object, e As StartupEventArgs)
-        Dim myPath = MyController.PictureRootFolder
         Dim objSplash As New SplashScreen("/images/LogoAbout.jpg")
         objSplash.Show(True, True)
 

@@ -161,11 +161,9 @@ Public Class CheckAndControlViewModel
     Private Sub CalculateForHelp()
         Try
 
-            Dim strValue As String = _Amount
-
             ' The grid callback is read from PassThroughObject. When it reports not OK, the help
             ' screen is left unchanged.
-            Dim objReturn As clsFault = CType(Parameter.PassThroughObject("pCreateGridInAlternative#Func(Of Boolean, Integer, String, clsAlternative, clsFault)"), Func(Of Boolean, Integer, String, clsAlternative, clsFault)).Invoke(IsChecked, Value, strValue, Choice)
+            Dim objReturn As clsFault = CType(Parameter.PassThroughObject("pCreateGridInAlternative#Func(Of Boolean, Integer, String, clsAlternative, clsFault)"), Func(Of Boolean, Integer, String, clsAlternative, clsFault)).Invoke(IsChecked, Value, _Amount, Choice)
 
             If objReturn.isOK = False Then
                 Exit Sub
@@ -228,8 +226,7 @@ Public Class CheckAndControlViewModel
 
                 ' When checked, this builds for example "T#5c#2.5" from Value 5, IsUDEnabled False
                 ' and Amount "2.5".
-                Dim strLocal_Value As String = "#" & Value.ToString
-                strLocal = strLocal & strLocal_Value
+                strLocal = strLocal & "#" & Value.ToString
 
                 If Not IsUDEnabled Then
                     strLocal = strLocal & "c"

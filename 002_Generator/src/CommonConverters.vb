@@ -236,8 +236,7 @@ Public Class FontSizeConverter
   Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.Convert
     Dim strinput As String = DirectCast(value, String)
     Dim fcon As New System.Windows.FontSizeConverter
-    Dim dblPoint As Double = DirectCast(fcon.ConvertFrom(strinput), Double)
-    Return dblPoint
+    Return DirectCast(fcon.ConvertFrom(strinput), Double)
   End Function
 
   Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.ConvertBack
@@ -278,9 +277,6 @@ Class StyleConverter
 
     If objStyle Is Nothing Then
       objStyle = doFirstElement.TryFindResource(strLookupName)
-      If objStyle Is Nothing Then
-        objStyle = Nothing
-      End If
     End If
 
     Return objStyle
