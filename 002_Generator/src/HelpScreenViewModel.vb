@@ -1,7 +1,7 @@
 Imports DBController
 
 ''' <summary>
-''' Base for help panels. It holds the private label, which is 0 when none is given.
+''' Base for help panels. It holds the private label, which is None when none is given.
 ''' </summary>
 Public MustInherit Class HelpScreenViewModel
 
@@ -27,7 +27,7 @@ Public MustInherit Class HelpScreenViewModel
 #Region " CTOR... "
 
     Public Sub New()
-        _objPrivateLabel = 0
+        _objPrivateLabel = clsEnums.enmPrivateLabel.None
     End Sub
 
     Public Sub New(objPrivateLabel As clsEnums.enmPrivateLabel)
