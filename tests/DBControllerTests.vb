@@ -176,9 +176,6 @@ Public Class DBControllerTests
 #Region "Enums and lists"
     <Fact>
     Public Sub Enums_GiveBothNamesOfOneThingOneValue()
-        Assert.Equal(DataColumEnhanced.enmAlignment.AlignLeft, DataColumEnhanced.enmAlignment.Left)
-        Assert.Equal(DataColumEnhanced.enmAlignment.AlignRight, DataColumEnhanced.enmAlignment.Right)
-        Assert.Equal(DataColumEnhanced.enmAlignment.AlignCenter, DataColumEnhanced.enmAlignment.Center)
         Assert.Equal(clsEnums.enmPrivateLabel.Jalrelix, clsEnums.enmPrivateLabel.Generator)
         Assert.Equal(clsEnums.enmPrivateLabel.Lanvirio, clsEnums.enmPrivateLabel.Zalritro)
         Assert.Equal(clsEnums.enmTask.Summary, clsEnums.enmTask.Execution)

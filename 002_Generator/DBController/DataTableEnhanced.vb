@@ -32,16 +32,10 @@ End Class
 Public Class DataColumEnhanced
     Inherits DataColumn
 
-    ''' <summary>
-    ''' The grids write the same alignment under two names; both have one value.
-    ''' </summary>
     Public Enum enmAlignment
         Left = 0
-        AlignLeft = 0
         Right = 1
-        AlignRight = 1
         Center = 2
-        AlignCenter = 2
     End Enum
 
 #Region "Properties"

@@ -18,11 +18,11 @@ Public Class PhotoAndGridView
             Dim maTextAlign As TextAlignment
             ' An unmatched alignment keeps the default value, TextAlignment.Left.
             Select Case objDataColum.Alignment
-                Case DBController.DataColumEnhanced.enmAlignment.AlignLeft
+                Case DBController.DataColumEnhanced.enmAlignment.Left
                     maTextAlign = TextAlignment.Left
-                Case DBController.DataColumEnhanced.enmAlignment.AlignRight
+                Case DBController.DataColumEnhanced.enmAlignment.Right
                     maTextAlign = TextAlignment.Right
-                Case DBController.DataColumEnhanced.enmAlignment.AlignCenter
+                Case DBController.DataColumEnhanced.enmAlignment.Center
                     maTextAlign = TextAlignment.Center
             End Select
 
