@@ -15,7 +15,7 @@ Public Class TMToolingGridViewModel
     Private _SelectedItem As DataRowView
     Private _LivePreviewItem As DataRowView = Nothing
     Private _HolderFamilyFilter As String
-    Private _ToolingAlternativesCount As String
+    Private _ToolingAlternativesCount As Integer
 
     Public ReadOnly Property ToolingAlternativesViewSource As CollectionViewSource
         Get

@@ -9,7 +9,7 @@ Public Class TTToolingGridViewModel
     Private _ToolingAlternatives As clsTTToolingSelectionCol
     Private _ToolingAlternativesViewSource As New CollectionViewSource()
     Private _ToolingAlternativesViewSourceCollection As DataView
-    Private _ToolingAlternativesCount As String
+    Private _ToolingAlternativesCount As Integer
     Private _SelectedItem As DataRowView
     Private _LivePreviewItem As DataRowView = Nothing
     Private _FilterList As List(Of DataColumEnhanced)
