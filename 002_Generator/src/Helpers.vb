@@ -113,8 +113,6 @@ Public Class Helpers
         ' backslash.
         If MyController.PictureRootFolder.Equals(My.Application.Info.DirectoryPath & "\images\", StringComparison.OrdinalIgnoreCase) OrElse MyController.PictureRootFolder.EndsWith("\" & _PrivateLabel.FastToString() & "\", StringComparison.OrdinalIgnoreCase) Then
             Return MyController.PictureRootFolder
-        ElseIf MyController.PictureRootFolder.Equals(My.Application.Info.DirectoryPath & "\images\", StringComparison.OrdinalIgnoreCase) Then
-            Return MyController.PictureRootFolder
         Else
             Return (MyController.PictureRootFolder & _PrivateLabel.FastToString)
         End If
