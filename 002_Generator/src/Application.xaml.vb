@@ -48,17 +48,17 @@ Class Application
                 _Mutex = Nothing
                 ' A hidden window is shown so the message box has an owner before any main window
                 ' exists.
-                Dim objOw As New Window With {.Visibility = Visibility.Hidden}
-                objOw.Show()
-                System.Windows.MessageBox.Show(objOw, "SyroTraius already running", "SyroTraius")
+                Dim objOwner As New Window With {.Visibility = Visibility.Hidden}
+                objOwner.Show()
+                System.Windows.MessageBox.Show(objOwner, "SyroTraius already running", "SyroTraius")
                 System.Windows.Application.Current.Shutdown()
                 Exit Sub
             End If
         End If
         ' Only the Generator private label opens its own branded window; every other label gets
         ' MainWindow.
-        Dim myCurrentViewModel As ViewModelLocator = CType(Application.Current.FindResource("ViewModelLocator"), ViewModelLocator)
-        Select Case myCurrentViewModel.MainWindowViewModel.GenLogicProcess.PrivateLabel
+        Dim myViewModelLocator As ViewModelLocator = CType(Application.Current.FindResource("ViewModelLocator"), ViewModelLocator)
+        Select Case myViewModelLocator.MainWindowViewModel.GenLogicProcess.PrivateLabel
             Case clsEnums.enmPrivateLabel.Generator
                 Dim objMainW As New MainWindowJalrelix
                 objMainW.Show()

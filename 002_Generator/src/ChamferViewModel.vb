@@ -346,8 +346,8 @@ Public Class ChamferViewModel
                 'за да може да се калкулира правилно.
 
 
-                Dim bcGen As DBController.GenLogic.GeneratedObject = CType(Me.Parameter.PassThroughObject("GeneratedObject"), DBController.GenLogic.GeneratedObject)
-                Dim strLengthofChamfer_txt3 As String
+                Dim objGeneratedObject As DBController.GenLogic.GeneratedObject = CType(Me.Parameter.PassThroughObject("GeneratedObject"), DBController.GenLogic.GeneratedObject)
+                Dim strChamferCheck As String
                 Dim decLengthOfChamfer_txt2 As Decimal
                 Dim decInputLength_txt1 As Decimal = CDec(txt1Text)
                 Dim decLengthOrAngle As Decimal
@@ -355,13 +355,13 @@ Public Class ChamferViewModel
                 decLengthOrAngle = CDec(txt3Text)
 
                 'Проверки на фаска:
-                strLengthofChamfer_txt3 = GenLogic.ObjectElement.Machining.Calculate_ChamferValues(decLengthOfChamfer_txt2, Nothing, CStr(decInputLength_txt1), CStr(decLengthOrAngle), bcGen)
+                strChamferCheck = GenLogic.ObjectElement.Machining.Calculate_ChamferValues(decLengthOfChamfer_txt2, Nothing, CStr(decInputLength_txt1), CStr(decLengthOrAngle), objGeneratedObject)
 
                 ' Any result other than "OK" is used as the error message for txt3. The txt2
                 ' assignment below goes through the txt2 setter, which re-checks txt1. It formats
                 ' with four decimals, so 2 becomes "2.0000".
-                If strLengthofChamfer_txt3 <> "OK" Then
-                    [Errors].AddError("txt3Text", strLengthofChamfer_txt3, False)
+                If strChamferCheck <> "OK" Then
+                    [Errors].AddError("txt3Text", strChamferCheck, False)
                 End If
 
                 'Записва дължината на разстояние от проверяваната по

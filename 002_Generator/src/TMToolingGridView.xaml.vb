@@ -31,15 +31,15 @@ Public Class TMToolingGridView
                 AlignStyle = TextAlignment.Center
         End Select
 
-        Dim HeaderStyle As Style = New Style(GetType(DataGridCell))
+        Dim myCellStyle As Style = New Style(GetType(DataGridCell))
 
-        HeaderStyle.Setters.Add(New Setter(Documents.Block.TextAlignmentProperty, AlignStyle))
+        myCellStyle.Setters.Add(New Setter(Documents.Block.TextAlignmentProperty, AlignStyle))
 
         ' Building on the grid's CellStyle keeps its other cell settings while alignment is
         ' overridden per column.
-        HeaderStyle.BasedOn = DirectCast(sender, DataGrid).CellStyle
+        myCellStyle.BasedOn = DirectCast(sender, DataGrid).CellStyle
 
-        MyColumn.CellStyle = HeaderStyle
+        MyColumn.CellStyle = myCellStyle
 
         'OCD Change.  I hate how autocreated columns are realigned from the column header notation.
         ' If the header is set to be left align, but the column data is right aligned, then the header

@@ -33,15 +33,15 @@ Public Class ThreadDimensionsView
                 AlignStyle = TextAlignment.Center
         End Select
 
-        Dim HeaderStyle As Style = New Style(GetType(DataGridCell))
+        Dim myCellStyle As Style = New Style(GetType(DataGridCell))
 
         ' TextAlignment is inherited, so setting it on the cell aligns the text inside.
-        HeaderStyle.Setters.Add(New Setter(Documents.Block.TextAlignmentProperty, AlignStyle))
+        myCellStyle.Setters.Add(New Setter(Documents.Block.TextAlignmentProperty, AlignStyle))
 
         ' BasedOn keeps the grid's own cell style; only alignment is overridden.
-        HeaderStyle.BasedOn = DirectCast(sender, DataGrid).CellStyle
+        myCellStyle.BasedOn = DirectCast(sender, DataGrid).CellStyle
 
-        MyColumn.CellStyle = HeaderStyle
+        MyColumn.CellStyle = myCellStyle
 
         'OCD Change.  I hate how autocreated columns are realigned from the column header notation.
         ' If the header is set to be left align, but the column data is right aligned, then the header

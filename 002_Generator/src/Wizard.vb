@@ -561,20 +561,20 @@ Public Class WizardViewModel
                     ' picture 1 "a.png", rotator 1 "b.png", picture 2 "c.png" and rotator 2
                     ' "d.png"; "a.png" alone fills only picture 1. Parts after a second backslash
                     ' or pipe are ignored.
-                    Dim split As String = objAlternative.PictureFileName.Split("\"c)(0)
-                    strPicture1 = split.Split("|"c)(0)
-                    If split.IndexOf("|") >= 0 Then
-                        strPicture1Rotator = split.Split("|"c)(1)
+                    Dim strPicture1Combo As String = objAlternative.PictureFileName.Split("\"c)(0)
+                    strPicture1 = strPicture1Combo.Split("|"c)(0)
+                    If strPicture1Combo.IndexOf("|") >= 0 Then
+                        strPicture1Rotator = strPicture1Combo.Split("|"c)(1)
                     End If
-                    Dim strPictureCombo As String
-                    strPictureCombo = ""
+                    Dim strPicture2Combo As String
+                    strPicture2Combo = ""
                     ' The test is > 0, so a name that starts with a backslash gives no second
                     ' picture.
                     If objAlternative.PictureFileName.IndexOf("\") > 0 Then
-                        strPictureCombo = objAlternative.PictureFileName.Split("\"c)(1)
-                        strPicture2 = strPictureCombo.Split("|"c)(0)
-                        If strPictureCombo.IndexOf("|") >= 0 Then
-                            strPicture2Rotator = strPictureCombo.Split("|"c)(1)
+                        strPicture2Combo = objAlternative.PictureFileName.Split("\"c)(1)
+                        strPicture2 = strPicture2Combo.Split("|"c)(0)
+                        If strPicture2Combo.IndexOf("|") >= 0 Then
+                            strPicture2Rotator = strPicture2Combo.Split("|"c)(1)
                         End If
                     End If
                 End If
